@@ -1,0 +1,6 @@
+''' <summary>
+''' The main window opens through StartupUri in Application.xaml, not from code here.
+''' </summary>
+Class Application
+    Inherits System.Windows.Application
+End Class

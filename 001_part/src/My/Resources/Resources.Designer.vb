@@ -1,0 +1,206 @@
+Option Strict On
+Option Explicit On
+
+Imports System
+
+Namespace My.Resources
+
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(), _
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Private resourceCulture As Global.System.Globalization.CultureInfo
+
+        '<summary>
+        '  返回此类使用的缓存的 ResourceManager 实例。
+        '</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("易字帖.Resources", GetType(Resources).Assembly)
+                    resourceMan = temp
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        '<summary>
+        '  使用此强类型资源类，为所有资源查找
+        '  重写当前线程的 CurrentUICulture 属性。
+        '</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+        Friend Property Culture() As Global.System.Globalization.CultureInfo
+            Get
+                Return resourceCulture
+            End Get
+            Set(ByVal value As Global.System.Globalization.CultureInfo)
+                resourceCulture = value
+            End Set
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property dabao() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("dabao", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property douyin() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("douyin", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Icon 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Ezitie() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Ezitie", resourceCulture)
+                Return CType(obj, System.Drawing.Icon)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Icon 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Ezt() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Ezt", resourceCulture)
+                Return CType(obj, System.Drawing.Icon)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Icon 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property JiaTing() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("JiaTing", resourceCulture)
+                Return CType(obj, System.Drawing.Icon)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property King() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("King", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property L1() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("L1", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property L2() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("L2", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property L3() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("L3", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property L4() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("L4", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property L5() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("L5", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property L6() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("L6", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Logo160() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Logo160", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Icon 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Main() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Main", resourceCulture)
+                Return CType(obj, System.Drawing.Icon)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property PNG0() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("PNG0", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property 软件图标() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("软件图标", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+    End Module
+End Namespace
