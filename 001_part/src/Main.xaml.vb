@@ -3,14 +3,14 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports CyvoTo.数据
 Imports CyvoTo.文件
-Imports MoluPanel.模板
+Imports FenmetraPanel.模板
 Imports CyvoTo.协议
 Imports Newtonsoft.Json
 Imports CyvoTo.EXIF
 Imports ZitieControl
 
 Partial Public Class MainWindow
-    Inherits MoluControls.WindowBase
+    Inherits FenmetraControls.WindowBase
 
 #Region "复用功能区-不可单独调用"
 
@@ -29,7 +29,7 @@ Partial Public Class MainWindow
                     Return
                 Case Else
                     If Me.Index.Visibility = Visibility.Visible Then
-                        MoluControls.MessageBoxY.Warning("请先选择模板，然后进行设置")
+                        FenmetraControls.MessageBoxY.Warning("请先选择模板，然后进行设置")
                         Return
                     End If
             End Select
@@ -81,7 +81,7 @@ Partial Public Class MainWindow
                             d = New CyvoTo.MyDes().decrypt(d, CyvoTo.MyDes.编码类型.Hex)
                             Try
                                 If d = "GeYIZITIE" Then
-                                    MoluControls.Msg.Warning("此底格为用户专属定制，仅定制者有权使用")
+                                    FenmetraControls.Msg.Warning("此底格为用户专属定制，仅定制者有权使用")
                                 Else
                                     Me.主参数.Dige = d
                                 End If
@@ -90,7 +90,7 @@ Partial Public Class MainWindow
                             End Try
                         End If
                     Catch ex As Exception
-                        MoluControls.Msg.Warning("该底格文件无效或已经失效，请重新选择")
+                        FenmetraControls.Msg.Warning("该底格文件无效或已经失效，请重新选择")
                     End Try
                 Case "黄金格", "八卦格", "回字格", "米字格", "田字格", "方格", "线格"
                     Me.主参数.Dige = s
@@ -111,7 +111,7 @@ Partial Public Class MainWindow
                 Case "背景图", "前景图"   '只是插入函数，所以不用执行setioc
                     Select Case Me.主参数.Style
                         Case "Div"
-                            MoluControls.Msg.Warning("自由排版可直接使用画图功能,无需使用此背景图和前景图功能")
+                            FenmetraControls.Msg.Warning("自由排版可直接使用画图功能,无需使用此背景图和前景图功能")
                         Case Else
                             Dim indx As Long = 99
 
@@ -136,7 +136,7 @@ Partial Public Class MainWindow
                             pct.尺寸 = New Size(CyvoTo.文件.图片(pct.图源).Width, CyvoTo.文件.图片(pct.图源).Height)
                             pct.坐标 = New Point(con * 20, con * 20)
 
-                            Dim con1 As New MoluPanel.模板.控件 With {
+                            Dim con1 As New FenmetraPanel.模板.控件 With {
                                     .编号 = pct.编号,
                                     .类型 = 2,
                                     .数据 = JsonConvert.SerializeObject(pct)
@@ -146,7 +146,7 @@ Partial Public Class MainWindow
                             Me.主面板.追加控件(con1)
                     End Select
                 Case "弹出注脚设置窗口"
-                    MoluControls.Msg.Warning("注脚功能已经取消,你可以在页面上点击鼠标右键,弹出菜单项,体验更完善的注脚功能")
+                    FenmetraControls.Msg.Warning("注脚功能已经取消,你可以在页面上点击鼠标右键,弹出菜单项,体验更完善的注脚功能")
                 Case "添加文字格"
                     Me.主面板.画板(模块指令.文字格)
                 Case "添加文本"
@@ -189,7 +189,7 @@ Partial Public Class MainWindow
 #Region "模块-印刷"
 
     Private Sub Doevent()
-        Dim t As New MoluPanel.DoEvents
+        Dim t As New FenmetraPanel.DoEvents
         PageLi_ReAction("ShowLoading", "页面生成中，请稍后……")
         t.DoEvents(True)
     End Sub
@@ -370,7 +370,7 @@ Partial Public Class MainWindow
         End Select
     End Sub
 
-    Private Function 唯代理(p As MoluPanel.Page) As Boolean '确定是模块介入
+    Private Function 唯代理(p As FenmetraPanel.Page) As Boolean '确定是模块介入
         '确定是模块介入
         If p.权限 = 模板权限.唯代理 Then
             If p.Support = "" Then p.Support = "molu"
@@ -396,7 +396,7 @@ Partial Public Class MainWindow
 #Region "方圆题头"
 
 
-    Friend WithEvents Wait As MoluControls.Waiting
+    Friend WithEvents Wait As FenmetraControls.Waiting
 
 #Region "目录页"
     Friend WithEvents Index As ScrollViewer

@@ -1,8 +1,8 @@
-Imports MoluPanel.模板.基本格式
-Imports MoluPanel.模板
-Imports MoluPanel
+Imports FenmetraPanel.模板.基本格式
+Imports FenmetraPanel.模板
+Imports FenmetraPanel
 Imports ZitieControl
-Imports MoluControls
+Imports FenmetraControls
 Imports System.Windows
 Imports System.Windows.Threading
 Imports CyvoTo

@@ -1,10 +1,10 @@
 Imports System.Windows.Controls
 Imports CyvoTo
-Imports MoluControls
-Imports MoluPanel
-Imports MoluPanel.全局
-Imports MoluPanel.基础
-Imports MoluPanel.模板
+Imports FenmetraControls
+Imports FenmetraPanel
+Imports FenmetraPanel.全局
+Imports FenmetraPanel.基础
+Imports FenmetraPanel.模板
 Imports ZitieControl
 Imports Newtonsoft
 Imports System.Windows.Controls.Primitives
@@ -52,7 +52,7 @@ Partial Public Class MainWindow
     Dim 常文 As New 常用文本
     Dim 定制 As New Made
     Dim 尺寸 As New Cell
-    Dim 主参数 As New MoluPanel.Page
+    Dim 主参数 As New FenmetraPanel.Page
     Dim Pnum As Integer = 1
     Public Event CloseFrom As CloseFromEventHandler
     Dim ICID As Integer = 0

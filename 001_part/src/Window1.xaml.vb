@@ -9,7 +9,7 @@ Partial Public Class Window1
     ''' Click counter. It is incremented before use, so the first click shows Li(1), not Li(0).
     ''' </summary>
     Dim Cn As Integer = 0
-    Dim Pd As New MoluPanel.PathDige(New Size(300, 300))
+    Dim Pd As New FenmetraPanel.PathDige(New Size(300, 300))
     Dim Li As New List(Of String)
     Dim Hl As New CyvoTo.HanYinLibrary
     Dim NewStr As String = ""
@@ -98,7 +98,7 @@ Partial Public Class Window1
         Cn += 1
         ' Mod keeps the index in range, so Cn = 43 gives Li(1).
         Pd.Name = Li(Cn Mod Li.Count)
-        Dim Xa As MoluPanel.XArr
+        Dim Xa As FenmetraPanel.XArr
         Xa = Pd.Li
         ' Only the four-character names (四线三格 and the three 拼音 styles) drop the border. Every
         ' other name is three characters long.
@@ -112,7 +112,7 @@ Partial Public Class Window1
         TestPbox.Xuge = Xa.Xu
         ' The grid is rendered after Dige and Xuge are set, giving one PNG per style name at 96
         ' dpi.
-        Dim GB As New MoluPanel.GridToBmp()
+        Dim GB As New FenmetraPanel.GridToBmp()
         GB.RenderVisaulToBitmap(AppDomain.CurrentDomain.BaseDirectory() + "\临时文件\" + Pd.Name + ".png ", PGrid, 96)
     End Sub
 
@@ -252,7 +252,7 @@ Partial Public Class Window1
     End Sub
 
     Private Sub ReadCSV_Click(sender As Object, e As RoutedEventArgs)
-        Dim Hz As New MoluPanel.HanziPinyin
+        Dim Hz As New FenmetraPanel.HanziPinyin
         Hz.Schar = "数"
         AddHandler Hz.ReHP, AddressOf HzPy_ReHP
         ' Looks up 数 on a pool thread, and HzPy_ReHP receives the entry.

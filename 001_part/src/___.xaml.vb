@@ -4,13 +4,13 @@ Imports CyvoTo.文件
 Imports CyvoTo.替换
 Imports CyvoTo.寻址
 
-Imports MoluControls
-Imports MoluControls.常用
+Imports FenmetraControls
+Imports FenmetraControls.常用
 
-Imports MoluPanel
-Imports MoluPanel.Page
-Imports MoluPanel.模板
-Imports MoluPanel.模板.事件内容
+Imports FenmetraPanel
+Imports FenmetraPanel.Page
+Imports FenmetraPanel.模板
+Imports FenmetraPanel.模板.事件内容
 
 Imports Newtonsoft.Json
 
@@ -29,7 +29,7 @@ Imports Template
 
 Imports ZitieControl
 Partial Public Class MainWindow
-    Inherits MoluControls.WindowBase
+    Inherits FenmetraControls.WindowBase
     Implements System.Windows.Markup.IComponentConnector
     Friend WithEvents 翻页器 As pageCtr
     Friend WithEvents 主容器 As ScrollBox
@@ -123,7 +123,7 @@ Partial Public Class MainWindow
     End Sub
 
 
-    Private Sub 写入模板(p As MoluPanel.Page, 文件 As String, Optional 同名文本 As Boolean = False, Optional 新图 As Boolean = True, Optional 模板 As Boolean = True)
+    Private Sub 写入模板(p As FenmetraPanel.Page, 文件 As String, Optional 同名文本 As Boolean = False, Optional 新图 As Boolean = True, Optional 模板 As Boolean = True)
         Try
             Dim 后缀 = CyvoTo.文件.后缀(文件)
             If 新图 Then
@@ -138,7 +138,7 @@ Partial Public Class MainWindow
             Dim S1 = Newtonsoft.Json.JsonConvert.SerializeObject(p)
             提示("", 3)
             S1 = CyvoTo.寻址.转相对(S1)
-            Dim P2 = JsonConvert.DeserializeObject(Of MoluPanel.Page)(S1)
+            Dim P2 = JsonConvert.DeserializeObject(Of FenmetraPanel.Page)(S1)
             提示("", 3)
             P2.模组.控件库.ForEach(Sub(x)
                                        x.清理矢量()
@@ -174,7 +174,7 @@ Partial Public Class MainWindow
 #Disable Warning BC42105
 #Disable Warning BC42106
 
-    Private Sub 主容器_返回操作(指令 As 操作类型, 控件 As MoluPanel.模板.控件)
+    Private Sub 主容器_返回操作(指令 As 操作类型, 控件 As FenmetraPanel.模板.控件)
         Dim T的控件 = 控件
         Select Case 指令
             Case 操作类型.模块移动
@@ -204,7 +204,7 @@ Partial Public Class MainWindow
                     Select Case T的控件.类型
                         Case 控件类型.模组
                             属性全隐(属性类型.模组属性, "主容器_返回操作>>>>>模组", T的控件.编号)
-                            Dim M = JsonConvert.DeserializeObject(Of MoluPanel.模块)(T的控件.数据)
+                            Dim M = JsonConvert.DeserializeObject(Of FenmetraPanel.模块)(T的控件.数据)
                             模块设置.序号 = T的控件.序号
                             模块设置.行 = M.参
                             模块设置.行.扩展.总页.总页 = 翻页器.总页数
@@ -220,14 +220,14 @@ Partial Public Class MainWindow
                             属性全隐(属性类型.全局设置)
                         Case 控件类型.笔顺格
                             属性全隐(属性类型.笔顺格属性, "主容器_返回操作>>>>>笔顺", T的控件.编号)
-                            笔顺格设置.行 = JsonConvert.DeserializeObject(Of MoluPanel.模板.笔顺)(T的控件.数据)
+                            笔顺格设置.行 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.笔顺)(T的控件.数据)
                             笔顺格设置.行.扩展.总页.总页 = 翻页器.总页数
                             笔顺格设置.行.扩展.总页.当前 = 翻页器.当前页
                             笔顺格设置.重载()
                         Case 控件类型.图元
-                            Dim T As MoluPanel.模板.图元 = JsonConvert.DeserializeObject(Of MoluPanel.模板.图元)(T的控件.数据)
+                            Dim T As FenmetraPanel.模板.图元 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.图元)(T的控件.数据)
                             Select Case T.类型
-                                Case MoluPanel.模板.图元.图元类型.方
+                                Case FenmetraPanel.模板.图元.图元类型.方
                                     属性全隐(属性类型.图元属性, "主容器_返回操作>>>>>图元", T的控件.编号)
                                     图形设置.元 = T
                                     图形设置.元.扩展.总页.总页 = 翻页器.总页数
@@ -243,7 +243,7 @@ Partial Public Class MainWindow
 
                         Case 控件类型.矢画图
                             属性全隐(属性类型.矢图属性, "主容器_返回操作>>>>>矢图", T的控件.编号)
-                            矢画图设置.元 = JsonConvert.DeserializeObject(Of MoluPanel.模板.图元)(T的控件.数据)
+                            矢画图设置.元 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.图元)(T的控件.数据)
                             矢画图设置.Visibility = Visibility.Visible
                             矢画图设置.元.扩展.总页.总页 = 翻页器.总页数
                             矢画图设置.当前页 = 翻页器.当前页
@@ -282,7 +282,7 @@ Partial Public Class MainWindow
                 文字格设置.重载()
             Case 属性类型.模块属性
                 '转换
-                Dim M = JsonConvert.DeserializeObject(Of MoluPanel.模块)(数据)
+                Dim M = JsonConvert.DeserializeObject(Of FenmetraPanel.模块)(数据)
                 属性全隐(属性类型.模组属性, , M.编号)
                 模块设置.序号 = 序号
                 模块设置.行 = M.参
