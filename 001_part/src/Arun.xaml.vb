@@ -32,7 +32,7 @@ Public Class Arun
             pp.Add(New KeyValuePair(Of String, String)("Over", MyVer))
             Dim post As New HttpPost(Comm.Server, pp)
             AddHandler post.ReGet, AddressOf post_ReGet
-            Dim t As New Threading.Thread(AddressOf post.Send)
+            Dim t As New System.Threading.Thread(AddressOf post.Send)
             t.Start()
         Catch ex As Exception
             Tlog.WriteEX(ex)

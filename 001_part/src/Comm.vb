@@ -7,4 +7,28 @@ Module Comm
     ''' </summary>
     Public ClientId As String = New MachineId().GetId
     Public Proxy As String = ""
+    ''' <summary>
+    ''' The account's version as the pages read it: 0 basic, 1 family, 2 professional.
+    ''' </summary>
+    Public Ver As Integer = 0
+
+    ''' <summary>
+    ''' The program's server, from the setting Base/Server; no host is built in.
+    ''' </summary>
+    Public ReadOnly Property Server As String
+        Get
+            Return Setting.Read("Base", "Server", "")
+        End Get
+    End Property
 End Module
+
+''' <summary>
+''' Runs the reseller lookup of wk on a pool thread.
+''' </summary>
+Public Class ew
+    Public wk As ZitieControl.Proxy
+
+    Public Sub wl(state As Object)
+        wk.Id(state)
+    End Sub
+End Class

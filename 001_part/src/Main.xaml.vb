@@ -38,12 +38,12 @@ Partial Public Class MainWindow
                 Case "Enable"
                 Case "A3", "A4", "A5", "B5", "8K", "16K"
                     Me.主参数.Paper = s
-                    ThreadPool.QueueUserWorkItem(Sub() Me.fg())
+                    ThreadPool.QueueUserWorkItem(Sub() Me.SetPageIdle())
                 Case "自定义"
                     Me.纸设.ShowDialog()
                 Case "横向", "纵向"
                     Me.主参数.Pfx = s
-                    ThreadPool.QueueUserWorkItem(Sub() Me.fj())
+                    ThreadPool.QueueUserWorkItem(Sub() Me.SetPageIdle2())
                 Case "硬笔", "软笔", "毛笔"
                     Me.主参数.Tool = s
                 Case "楷书", "行书", "行楷书", "隶书", "笔画", "控笔", "手写"
@@ -396,11 +396,8 @@ Partial Public Class MainWindow
 #Region "方圆题头"
 
 
-    Friend WithEvents Wait As FenmetraControls.Waiting
 
 #Region "目录页"
-    Friend WithEvents Index As ScrollViewer
-    Friend WithEvents InPage As InPage
 
 #End Region
 
@@ -408,7 +405,6 @@ Partial Public Class MainWindow
 
 #End Region
 
-    Friend WithEvents VWPC As Slider
 
 #End Region
 

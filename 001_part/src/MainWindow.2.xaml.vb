@@ -115,7 +115,7 @@ Partial Public Class MainWindow
         s = s.Replace(vbCr, "").Replace(vbLf, "")
         ' The same code goes to the setting Base/SUP, the container, the messaging dialog and
         ' Comm, so all four hold the same value.
-        Setting.Write("Base", "SUP", s)
+        CyvoTo.Setting.Write("Base", "SUP", s)
         主容器.SaleId = s
         wx.Proxy = s
         Comm.ProXy = s
@@ -142,7 +142,7 @@ Partial Public Class MainWindow
                 d.Width = 1000 : d.Height = 600
                 d.Title = "版本介绍"
                 d.版本 = 版本
-                d.Cid = Cid
+                d.Cid = ClientId
                 d.VerStr = VerStr
                 d.代理 = Comm.ProXy
                 d.Type = donate.类型._升级付费
@@ -180,7 +180,7 @@ Partial Public Class MainWindow
                 Else
                     Dim DON As New donate
                     DON.ProxyId = Comm.ProXy
-                    DON.Cid = Cid
+                    DON.Cid = ClientId
                     DON.ShowDialog()
                 End If
 
@@ -204,11 +204,11 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub Getini()
-        If Setting.Read("Base", "ShowMSG", "") = False Then
+        If CyvoTo.Setting.Read("Base", "ShowMSG", "") = False Then
             Dim a As New CopyRight
             a.ShowDialog()
         End If
-        Dim dbs As String = Setting.Read("Base", "DB", "")
+        Dim dbs As String = CyvoTo.Setting.Read("Base", "DB", "")
     End Sub
 
 
@@ -228,13 +228,13 @@ Partial Public Class MainWindow
                     主容器.Weiyi = New Thickness(xy.X, xy.Y, 0, 0)
                     ' The redraw is queued to the thread pool so the move handler returns at once;
                     ' both the page parameters and the container get the offset so they agree.
-                    ThreadPool.QueueUserWorkItem(Sub() fq())
+                    ThreadPool.QueueUserWorkItem(Sub() SetWeiyiIdle())
                 Case "GRID"
                     主容器.页参.LTG = xy
                     主参数.LTG = xy
                     ' The grid origin is stored both in the container's page settings and in the
                     ' page parameters before the redraw is queued.
-                    ThreadPool.QueueUserWorkItem(Sub() ft())
+                    ThreadPool.QueueUserWorkItem(Sub() ModiLTGIdle())
             End Select
         Catch ex As Exception
             Tlog.Msg(ex, "易字帖")

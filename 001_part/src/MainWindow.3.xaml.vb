@@ -254,8 +254,8 @@ Partial Public Class MainWindow
         End With
         停滞.CZ = G
         停滞.延时 = 1000
-        Dim myThreadDelegate As New Threading.ThreadStart(AddressOf 停滞.执行)
-        Dim myThread As New Threading.Thread(myThreadDelegate)
+        Dim myThreadDelegate As New System.Threading.ThreadStart(AddressOf 停滞.执行)
+        Dim myThread As New System.Threading.Thread(myThreadDelegate)
         myThread.Start()
     End Sub
 

@@ -64,7 +64,6 @@ Partial Public Class MainWindow
     ''' </summary>
     Dim 开始时间 As Long = Unix.Unix(0)
     Dim Sleep As New Sleep(0, 4000)
-    Public Property hidewx As Boolean = False
     Dim Datmp As New List(Of donate)
     Dim Ceshi As New DefaultAsynNotify
     Dim 试用申请 As Boolean = False
@@ -94,50 +93,6 @@ Partial Public Class MainWindow
     ''' </summary>
     Const PubMsg = "软件作者邀请您加入""字帖设计交流群"",同各地书法老师及字帖设计者交流行业经验及字帖设计制作经验," & vbCrLf & "添加作者微信:qingshanjushi,作者邀请您入群"
     Dim 文件名 As String = ""
-
-    ''' <summary>
-    ''' Because these fields are WithEvents, Handles clauses elsewhere in the partial class bind to
-    ''' whatever object each field holds. Assigning a new object moves those handlers off the old
-    ''' one.
-    ''' </summary>
-    Friend WithEvents BotBar As RowDefinition
-    Friend WithEvents Fbtn1 As TextBlock
-    Friend WithEvents ProBox As Grid
-    Friend WithEvents 设置区 As ColumnDefinition
-    Friend WithEvents 缩放器 As Image
-    Friend WithEvents VipBtn As IBtn
-    Friend WithEvents BindBtn As IBtn
-    Friend WithEvents GpTop As RowDefinition
-    Friend WithEvents GpBody As RowDefinition
-    Friend WithEvents GpBoot As RowDefinition
-    Friend WithEvents Gsplit As GridSplitter
-    Friend WithEvents 属性区 As Grid
-    Friend WithEvents LayoutRoot As Grid
-    Friend WithEvents LeftMenu As StackPanel
-    Friend WithEvents 纸张 As MenuLi
-    Friend WithEvents 方向 As MenuLi
-    Friend WithEvents 新模板 As StackPanel
-    Friend WithEvents 字格 As MenuLi
-    Friend WithEvents 笔顺格 As MenuLi
-    Friend WithEvents 文字 As MenuLi
-    Friend WithEvents 位图 As MenuLi
-    Friend WithEvents 矩形 As MenuLi
-    Friend WithEvents NowVer As TextBlock
-    Friend WithEvents VerIco As TextBlock
-    Friend WithEvents NewVer As TextBlock
-    Friend WithEvents UpBtn As MButton
-    Friend WithEvents UPIco As TextBlock
-    Friend WithEvents Up_Log As TextBlock
-    Friend WithEvents YuanIco As TextBlock
-    Friend WithEvents 远程协助 As TextBlock
-    Friend WithEvents MyIco As TextBlock
-    Friend WithEvents Zming As TextBlock
-    Friend WithEvents WxIco As TextBlock
-    Friend WithEvents Zweixin As TextBlock
-    Friend WithEvents ZDouyin As TextBlock
-    Friend WithEvents Adjust As Adjust
-    Friend WithEvents Cojust As CoJust
-    Friend WithEvents 表格设置 As DgJust
 
     ''' <summary>
     ''' All the field initializers above, including every dialog instance, run before this call, so

@@ -4,7 +4,6 @@ Partial Public Class MainWindow
     Inherits FenmetraControls.WindowBase
 
     Dim _hidewx As Boolean
-    Private Const PubMsg As String = "软件作者邀请您加入""字帖设计交流群"",同各地书法老师及字帖设计者交流行业经验及字帖设计制作经验," & vbCrLf & "添加作者微信:example_author,作者邀请您入群"
 
     Private Function 唯用户(p As FenmetraPanel.Page, f As String) As Boolean
         If CyvoTo.文件.后缀(f) = 文件.后缀类型.pyz Then Return True
@@ -291,7 +290,7 @@ Partial Public Class MainWindow
     End Sub
     Private Sub PostOnline(Optional S As Boolean = False)
         Dim Ap As New ZitieControl.Api
-        Ap.Cid = Cid
+        Ap.Cid = ClientId
         Ap.Start = 开始时间
         System.Threading.ThreadPool.QueueUserWorkItem(New System.Threading.WaitCallback(AddressOf Ap.运行))
     End Sub
@@ -314,7 +313,7 @@ Partial Public Class MainWindow
     End Function
     Private Sub GetLock()
         Dim Ap As New ZitieControl.Api
-        Ap.Cid = LockId
+        Ap.Cid = ClientId
         Ap.Test = TestId()
         AddHandler Ap.ReLock, AddressOf A_ReLock
         System.Threading.ThreadPool.QueueUserWorkItem(New System.Threading.WaitCallback(AddressOf Ap.校验))
@@ -324,7 +323,7 @@ Partial Public Class MainWindow
     End Sub
     Private Sub GetUid(Optional S As Boolean = False)
         Dim Ap As New ZitieControl.Api
-        Ap.Cid = Cid
+        Ap.Cid = ClientId
         Ap.Test = TestId()
         Ap.SY = IIf(S, "-1", IIf(试用申请 = False, "0", "1"))
         AddHandler Ap.ReUid, AddressOf A_ReUid
@@ -352,7 +351,7 @@ Partial Public Class MainWindow
                     wx.Hide()
                     If 代理请求 Then
                         代理请求 = False
-                        Dim mmm As New ZitieControl.donate() With {.ProxyId = ProXy, .Cid = Comm.Cid}
+                        Dim mmm As New ZitieControl.donate() With {.ProxyId = Comm.ProXy, .Cid = Comm.ClientId}
                         mmm.ShowDialog()
                     End If
                 Catch ex As Exception
@@ -470,7 +469,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub VWPC_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        System.Threading.ThreadPool.QueueUserWorkItem(New Threading.WaitCallback(AddressOf fm))
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub() SetViewSizeIdle())
     End Sub
     Private Sub SetViewSize()
         主容器.ModiView(VWPC.Value / 100, New Point(0, 0))

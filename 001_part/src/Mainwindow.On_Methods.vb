@@ -13,8 +13,6 @@ Partial Public Class MainWindow
     Inherits FenmetraControls.WindowBase
 
 
-    Private Const PubMsg As String = "软件作者邀请您加入""字帖设计交流群"",同各地书法老师及字帖设计者交流行业经验及字帖设计制作经验," & vbCrLf & "添加作者微信:example_wechat,作者邀请您入群"
-
     Private Sub post_ReGet(s As String)
         Try
             ' A non-numeric reply makes CInt throw, and the catch ignores it. Only a strictly
@@ -59,13 +57,13 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub 活动公告(Optional M As String = PubMsg)
         Try
-            已显示公告 = Setting.Read("Base", "PubMsg", "")
+            已显示公告 = CyvoTo.Setting.Read("Base", "PubMsg", "")
             If 已显示公告 = False And M <> "" Then
                 已显示公告 = True
                 If FenmetraControls.Msg.公告(M, 200, Nothing, 14) Then
-                    Setting.Write("Base", "PubMsg", True)
+                    CyvoTo.Setting.Write("Base", "PubMsg", True)
                 Else
-                    Setting.Write("Base", "PubMsg", False)
+                    CyvoTo.Setting.Write("Base", "PubMsg", False)
                 End If
             End If
         Catch ex As Exception

@@ -1,5 +1,5 @@
 Imports CyvoTo
-Public Class Temp
+Partial Public Class Temp
 
     '可跟踪事件
     Public Event StatusChanged(ByVal a As String, ByVal s As String)

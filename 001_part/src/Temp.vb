@@ -1,6 +1,6 @@
 Imports CyvoTo
 Imports System.Data
-Public Class Temp
+Partial Public Class Temp
 
     Public Event ReSta(a As String, s As String)
     Public Sub CnPy()

@@ -149,7 +149,7 @@ Partial Public Class Window1
         txt._ThSleep = 1
         AddHandler txt.MyEvent, AddressOf Txt_MyEvent
         ' Reading runs on a pool thread, so MyEvent handlers run off the UI thread.
-        Threading.ThreadPool.QueueUserWorkItem(Sub()
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub()
                                                    txt.GetByL()
                                                End Sub)
 
@@ -247,7 +247,7 @@ Partial Public Class Window1
         AddHandler Tx.ReturnStr, AddressOf Des_ReturnStr
         ' Decryption runs on a pool thread. Des_ReturnStr receives the text and writes it to
         ' py2.txt.
-        Threading.ThreadPool.QueueUserWorkItem(Sub() Tx.ReadStr())
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub() Tx.ReadStr())
 
     End Sub
 
@@ -256,7 +256,7 @@ Partial Public Class Window1
         Hz.Schar = "数"
         AddHandler Hz.ReHP, AddressOf HzPy_ReHP
         ' Looks up 数 on a pool thread, and HzPy_ReHP receives the entry.
-        Threading.ThreadPool.QueueUserWorkItem(Sub() Hz.Search())
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub() Hz.Search())
 
     End Sub
 

@@ -31,13 +31,6 @@ Imports ZitieControl
 Partial Public Class MainWindow
     Inherits FenmetraControls.WindowBase
     Implements System.Windows.Markup.IComponentConnector
-    Friend WithEvents 翻页器 As pageCtr
-    Friend WithEvents 主容器 As ScrollBox
-    Friend WithEvents 属性箭头 As FButton
-    Friend WithEvents 软件操作技巧 As 操作技巧
-    Friend WithEvents 矢图 As MenuLi
-    Friend WithEvents 图元 As MenuLi
-    Friend WithEvents 模块 As MenuLi
     Private Sub 全局属性(Optional 信息 As String = "")
         Try
             If 信息 <> "" Then

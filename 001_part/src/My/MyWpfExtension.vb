@@ -57,7 +57,7 @@ Namespace My
             End Get
         End Property
 
-        <EditorBrowsable(EditorBrowsableState.Never), MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")>
+        <EditorBrowsable(EditorBrowsableState.Never)>
         Friend NotInheritable Class MyWindows
 
             <ThreadStatic()> Private Shared s_WindowBeingCreated As Hashtable
