@@ -50,6 +50,7 @@ Partial Public Class MainWindow
         主参数 = New FenmetraPanel.Page
         固定总页 = 0
         主参数 = p
+        AddHandler 主参数.返回控件, AddressOf 主参数_返回控件
         提示("", 3)
         主参数.ChuanTou = IIf(p.Ftyp = "RowCp2", True, False)
         If 主参数.Snum <= 0 Then

@@ -34,7 +34,7 @@ End Class
 ''' The cards of one sheet.
 ''' </summary>
 Public Class CardLI
-    Public Property LI As New List(Of Card)
+    Public Property LI As New List(Of HanYin)
     ''' <summary>
     ''' False until the cards are loaded for the current text.
     ''' </summary>
