@@ -204,7 +204,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub Getini()
-        If CyvoTo.Setting.Read("Base", "ShowMSG", "") = False Then
+        If CyvoTo.Setting.Read("Base", "ShowMSG", "False") = False Then
             Dim a As New CopyRight
             a.ShowDialog()
         End If

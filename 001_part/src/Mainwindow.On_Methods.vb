@@ -57,7 +57,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub 活动公告(Optional M As String = PubMsg)
         Try
-            已显示公告 = CyvoTo.Setting.Read("Base", "PubMsg", "")
+            已显示公告 = CyvoTo.Setting.Read("Base", "PubMsg", "False")
             If 已显示公告 = False And M <> "" Then
                 已显示公告 = True
                 If FenmetraControls.Msg.公告(M, 200, Nothing, 14) Then

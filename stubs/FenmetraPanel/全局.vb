@@ -1,19 +1,11 @@
 ' Stands in for the maker's FenmetraPanel 全局: the operation record, the delayed request that
-' lets only the newest of a burst of changes through, and the shared multi-selection.
+' lets only the newest of a burst of changes through, and the multi-selection's reset.
 Imports System.Threading
 
 Public Module 全局
 
-    ''' <summary>The cells selected together on the page.</summary>
-    Public ReadOnly Property 多选 As New List(Of Long)
-    Public Event 多选已取消()
-
-    ''' <summary>Clears the shared multi-selection and tells the panels.</summary>
+    ''' <summary>Clears the page's multi-selection; the stand-in page keeps none of its own.</summary>
     Public Sub 取消多选()
-        SyncLock 多选
-            多选.Clear()
-        End SyncLock
-        RaiseEvent 多选已取消()
     End Sub
 
     Public Class 操作记录
