@@ -10,7 +10,8 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Every dialog's, the pager's, the page's and the grid editor's command comes here. Cell commands
     ''' carry the cell's 编号 and go to the cell helper that answers them; page commands carry the page
-    ''' number in 信息. The special cells are handed back to the page and redrawn afterwards.
+    ''' number in 信息, grid commands the grid's name. The special cells are handed back to the page
+    ''' and redrawn afterwards.
     ''' </summary>
     Private Sub 主容器_返回指令(指令 As 单元事件, 内容 As 事件内容)
         Select Case 指令
@@ -23,6 +24,16 @@ Partial Public Class MainWindow
                 Return
             Case 单元事件.设置变更
                 提示(内容.信息, 3)
+                Return
+            Case 单元事件.底格
+                ' -2 is the page's own grid (ReSelect "更多"); other numbers are cells, whole columns
+                ' where 行 is 0, or the selected group for -1.
+                If 内容.编号 = -2 Then
+                    主参数.Dige = 内容.信息
+                    SetDige()
+                Else
+                    特殊底格(内容.编号, 内容.信息, 主参数.XYN.Height)
+                End If
                 Return
             Case 单元事件.笔顺
                 设笔顺格(内容.编号)
@@ -40,6 +51,8 @@ Partial Public Class MainWindow
                 Add特殊格2(内容.编号)
             Case 单元事件.填空刷子
                 Add特殊格3(内容.编号)
+            Case 单元事件.边左边界
+                Add特殊格4(内容.编号)
             Case 单元事件.退格擦除
                 showFromHidden(内容.编号)
             Case 单元事件.空格

@@ -99,10 +99,6 @@ Public Class MyJson
     Public Function ReadJsonD() As String
         Return New MyDes().decrypt(File.ReadAllText(Path).Trim, MyDes.编码类型.Hex)
     End Function
-
-    Public Sub SaveJsonDes()
-        Call New Text().CreatNewFile(Path, MyDes.加密(Newtonsoft.Json.JsonConvert.SerializeObject(Obj)))
-    End Sub
 End Class
 
 ''' <summary>

@@ -54,8 +54,8 @@ Public Class 下载
 End Class
 
 ''' <summary>
-''' A timer loop for a pool thread (持续 or While, as a WaitCallback): it waits 开始 ms, then
-''' raises ReB with the tick's count (0, 1, ...) every 间隔 ms until 运行 (or Key) is set False.
+''' A timer loop for a pool thread (持续, as a WaitCallback): it waits 开始 ms, then
+''' raises ReB with the tick's count (0, 1, ...) every 间隔 ms until 运行 is set False.
 ''' While 暂停 is True the ticks pass without ReB.
 ''' </summary>
 Public Class Sleep
@@ -70,15 +70,6 @@ Public Class Sleep
         Me.间隔 = 间隔
     End Sub
 
-    Public Property Key As Boolean
-        Get
-            Return 运行
-        End Get
-        Set(value As Boolean)
-            运行 = value
-        End Set
-    End Property
-
     Public Sub 持续(state As Object)
         Threading.Thread.Sleep(开始)
         Dim i As Integer = 0
@@ -86,9 +77,5 @@ Public Class Sleep
             If Not 暂停 Then RaiseEvent ReB(i) : i += 1
             Threading.Thread.Sleep(间隔)
         Loop
-    End Sub
-
-    Public Sub [While](state As Object)
-        持续(state)
     End Sub
 End Class
