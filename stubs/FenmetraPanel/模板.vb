@@ -342,7 +342,6 @@ Public Module 模板
 
     Public Class 文本
         Public Property 编号 As Long
-        Public Property 内容 As String = ""
         Public Property 坐标 As Point
         Public Property 扩展 As New 页码扩展
     End Class
