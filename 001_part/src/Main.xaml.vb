@@ -46,6 +46,7 @@ Partial Public Class MainWindow
                     ThreadPool.QueueUserWorkItem(Sub() Me.SetPageIdle2())
                 Case "硬笔", "软笔", "毛笔"
                     Me.主参数.Tool = s
+                    Me.SetTool()
                 Case "楷书", "行书", "行楷书", "隶书", "笔画", "控笔", "手写"
                     Me.主参数.Shuti = s
                     Me.主参数.Font = 名称转字体(主参数.Shuti)
@@ -60,6 +61,7 @@ Partial Public Class MainWindow
                         Dim f = myFonts.ElementAtOrDefault(0)
                         Me.主参数.Font = f
                         Me.主参数.元素 = IIf(s = "控笔", 内容类型.控笔, IIf(s = "笔画", 内容类型.笔画, IIf(s = "手写", 内容类型.手写, 内容类型.字帖)))
+                        Me.SetFont()
                     Catch ex As Exception
                     End Try
                 Case "载入"
@@ -84,6 +86,7 @@ Partial Public Class MainWindow
                                     FenmetraControls.Msg.Warning("此底格为用户专属定制，仅定制者有权使用")
                                 Else
                                     Me.主参数.Dige = d
+                                    Me.SetDige()
                                 End If
                             Catch ex As Exception
                                 MsgBox("此底格已经失效,请联系软件作者解决")
@@ -94,6 +97,7 @@ Partial Public Class MainWindow
                     End Try
                 Case "黄金格", "八卦格", "回字格", "米字格", "田字格", "方格", "线格"
                     Me.主参数.Dige = s
+                    Me.SetDige()
                 Case "更多"
                     Me.DgSel.编号 = -2
                     Me.DgSel.版本 = Me.版本
@@ -104,8 +108,10 @@ Partial Public Class MainWindow
                     Me.底设.ShowDialog()
                 Case "横向书写", "纵向书写", "纵向书写左起"
                     Me.主参数.Shuxie = s
+                    Me.SetShuxie()
                 Case "实心字", "空心字", "解析字"
                     Me.主参数.Ziyang = s
+                    Me.SetFont()
                 Case "弹出文字编辑窗口"
                 Case "弹出背景编辑窗口"
                 Case "背景图", "前景图"   '只是插入函数，所以不用执行setioc

@@ -135,7 +135,7 @@ Partial Public Class MainWindow
             Case "DelPage"
                 Try
                     原始总页 = 主参数.总页 - 1
-                    新的总页()
+                    新的总页("DelPage")
                 Catch ex As Exception
 
                 End Try
@@ -181,9 +181,9 @@ Partial Public Class MainWindow
         PageNum("NewPnum")
     End Sub
 
-    Private Sub 新的总页()
+    Private Sub 新的总页(Optional 提示 As String = "NewPnum")
         主参数.总页 = Math.Max(原始总页, 页码库.最大页())
-        PageNum("NewPnum")
+        PageNum(提示)
     End Sub
 
     Private Sub Pick_ReColor(c As CyvoTo.颜色.色彩)

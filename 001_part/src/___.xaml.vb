@@ -68,8 +68,9 @@ Partial Public Class MainWindow
     End Sub
     Private Sub 取消多选(Optional 激活编号 As Integer = 0, Optional 类别 As 类型 = 类型.文本格)
         Trace.WriteLine("取消多选:::::::" & 激活编号)
+        Dim 多选 = 选中组.编号.Count > 0
         选中组.清理()
-        If 选中组.编号.Count > 0 Then
+        If 多选 Then
             特格显示(False, False)
             全局.取消多选()
         End If
@@ -210,7 +211,7 @@ Partial Public Class MainWindow
                             文字格设置.行.扩展.总页.当前 = 翻页器.当前页
                             文字格设置.重载()
                         Case 控件类型.全局设置
-                            属性全隐(属性类型.全局设置)
+                            全局属性(T的控件.数据)
                         Case 控件类型.笔顺格
                             属性全隐(属性类型.笔顺格属性, "主容器_返回操作>>>>>笔顺", T的控件.编号)
                             笔顺格设置.行 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.笔顺)(T的控件.数据)
