@@ -2,7 +2,7 @@ Imports System.Security.Cryptography
 
 ''' <summary>
 ''' DES (CBC, PKCS7) over the text that the program's 底格, sheet and .ezt files carry, written as
-''' hex. The key's first 8 bytes (UTF-8, zero-filled) are both key and IV. No key is built in.
+''' hex. The key's first 8 bytes (UTF-8, zero-filled) are both key and IV.
 ''' </summary>
 Public Class MyDes
     Public Enum 编码类型
@@ -11,11 +11,13 @@ Public Class MyDes
 
     Private Shared _密钥 As String
     ''' <summary>
-    ''' The key of the program's files: the setting Base/DesKey unless it is set here.
+    ''' The key of the program's files: the setting Base/DesKey unless it is set here; where the
+    ''' setting is empty, the key that the program's files name.
     ''' </summary>
     Public Shared Property 密钥 As String
         Get
             If _密钥 Is Nothing Then _密钥 = Setting.Read("Base", "DesKey", "")
+            If _密钥 = "" Then _密钥 = "YOUR_DES_KEY"
             Return _密钥
         End Get
         Set(value As String)

@@ -168,8 +168,10 @@ Public Class MenuLi
     End Sub
 End Class
 
-''' <summary>The template picker. The maker's template library is not to be had, so it lists none;
-''' the mouse wheel over it is handed on by ReDelta.</summary>
+''' <summary>The template picker: lists the sheets saved in 地址库.保存字帖 (PNG files whose text
+''' chunk holds the page, as 写入模板 writes it); a double click on one raises ReTemplate. The maker's
+''' template library is not to be had, so it lists no built-in templates. The mouse wheel over it is
+''' handed on by ReDelta.</summary>
 Public Class InPage
     Inherits UserControl
     Public Event ReAction(p As FenmetraPanel.Page)
@@ -177,13 +179,41 @@ Public Class InPage
     Public Event ReMore(A As String)
     Public Event ReTemplate(p As FenmetraPanel.Page, 文件 As String)
     Public Property Admin As Boolean
+    Private ReadOnly 列表 As New ListBox
+
+    Public Sub New()
+        Content = 列表
+        AddHandler Loaded, Sub() 刷新首页()
+        AddHandler 列表.MouseDoubleClick, Sub() 打开(TryCast(列表.SelectedItem, String))
+    End Sub
 
     ''' <summary>Back to the picker's first page for a new sheet.</summary>
     Public Sub SetNewp()
+        刷新首页()
     End Sub
 
     ''' <summary>Reads the saved sheets again.</summary>
     Public Sub 刷新首页()
+        列表.Items.Clear()
+        If Not IO.Directory.Exists(地址库.保存字帖) Then Return
+        For Each f In IO.Directory.GetFiles(地址库.保存字帖, "*.png")
+            列表.Items.Add(IO.Path.GetFileName(f))
+        Next
+    End Sub
+
+    ''' <summary>Reads the page from the sheet's text: "(" and JSON for a template, else the hex that
+    ''' 存储 wrote. A sheet that cannot be read is skipped with a line in the log.</summary>
+    Private Sub 打开(名称 As String)
+        If 名称 Is Nothing Then Return
+        Dim 文件 = IO.Path.Combine(地址库.保存字帖, 名称)
+        Try
+            Dim s = CyvoTo.EXIF.Img.读PNG(文件)
+            If s = "" Then Throw New IO.InvalidDataException("no sheet in the PNG's text")
+            s = If(s.StartsWith("("), s.Substring(1), New CyvoTo.MyDes().decrypt(s, CyvoTo.MyDes.编码类型.Hex))
+            RaiseEvent ReTemplate(Newtonsoft.Json.JsonConvert.DeserializeObject(Of FenmetraPanel.Page)(s), 文件)
+        Catch ex As Exception
+            CyvoTo.Tlog.WriteLine(文件 & ": " & ex.Message)
+        End Try
     End Sub
 
     ''' <summary>Lets the user pick a module file under 目录 (below the program's folder); 地址 stays ""
