@@ -20,6 +20,14 @@ Public Class OfficesTests
         ' Row 2 is absent; row 3 has a blank first cell.
         Dim r3 = sh.CreateRow(3)
         r3.CreateCell(1).SetCellValue("shu")
+        ' Sheet N has a blank header cell between two named ones.
+        Dim n = wb.CreateSheet("N")
+        n.CreateRow(0).CreateCell(0).SetCellValue("HZ")
+        n.GetRow(0).CreateCell(2).SetCellValue("PY")
+        Dim nr = n.CreateRow(1)
+        nr.CreateCell(0).SetCellValue("数")
+        nr.CreateCell(1).SetCellValue("4")
+        nr.CreateCell(2).SetCellValue("shu")
         Using fs As New FileStream(f, FileMode.Create)
             wb.Write(fs)
         End Using
@@ -32,6 +40,14 @@ Public Class OfficesTests
         Assert.True(IsDBNull(t.Rows(1)("HZ")))
         Assert.Equal("shu", t.Rows(1)("PY"))
         Assert.Null(Offices.ReadExcelToDataTable(Path.Combine(TempDir(), "none.xls")))
+
+        Dim whole = Offices.ReadExcelToDataTable(f, isFirstRowColumn:=False)
+        Assert.Equal(3, whole.Rows.Count)
+        Assert.Equal("PY", whole.Rows(0)(1))
+        Dim blank = Offices.ReadExcelToDataTable(f, "N")
+        Assert.Equal(3, blank.Columns.Count)
+        Assert.Equal("4", blank.Rows(0)(1))
+        Assert.Equal("shu", blank.Rows(0)("PY"))
     End Sub
 
     Private Shared Function Table() As DataTable

@@ -9,6 +9,17 @@ Public Class RealRandTests
     End Sub
 
     <Fact>
+    Public Sub NextIsEvenOverAWideRange()
+        ' The lowest quarter of this range must come up about a quarter of the time, not half.
+        Dim r As New RealRand
+        Dim low = 0
+        For i = 1 To 800
+            If r.Next(Integer.MinValue, 1 << 30) < Integer.MinValue + (1 << 30) Then low += 1
+        Next
+        Assert.InRange(low, 120, 280)
+    End Sub
+
+    <Fact>
     Public Sub EqualBoundsThrow()
         Assert.Throws(Of ArgumentOutOfRangeException)(Function() (New RealRand).Next(3, 3))
     End Sub

@@ -34,7 +34,10 @@ Public Class Offices
 
             ' WorkbookFactory chooses the .xls or .xlsx reader from the file content, not from the
             ' extension.
-            Dim workbook = WorkbookFactory.Create(New FileStream(fileName, FileMode.Open, FileAccess.Read))
+            Dim workbook As IWorkbook
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                workbook = WorkbookFactory.Create(stream)
+            End Using
             If Not String.IsNullOrEmpty(sheetName) Then
                 sheet = workbook.GetSheet(sheetName)
                 ' An unknown sheet name falls back to the first sheet instead of failing.
@@ -52,10 +55,13 @@ Public Class Offices
 
                 '是否第一行是列标头
                 If isFirstRowColumn Then
-                    For i As Integer = firstRow.FirstCellNum To cellCount - 1
+                    For i As Integer = 0 To cellCount - 1
                         Dim cell As ICell = firstRow.GetCell(i)
-                        ' A blank header cell adds no column.
-                        If cell Is Nothing Then Continue For
+                        ' A blank header cell adds an unnamed column, so each column keeps its cell's index.
+                        If cell Is Nothing Then
+                            data.Columns.Add()
+                            Continue For
+                        End If
                         Dim cellValue As String = cell.StringCellValue
                         If cellValue IsNot Nothing Then
                             Dim column As New DataColumn(cellValue)
@@ -64,6 +70,10 @@ Public Class Offices
                     Next
                     startRow = sheet.FirstRowNum + 1
                 Else
+                    ' Without a header row the columns are unnamed, one for each cell of the first row.
+                    For i As Integer = 0 To cellCount - 1
+                        data.Columns.Add()
+                    Next
                     startRow = sheet.FirstRowNum
                 End If
                 '最后一行的标号
@@ -96,32 +106,33 @@ Public Class Offices
     Public Shared Function csvToDataTable(ByVal file As String) As DataTable
         Dim connectionstring As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + file + ";Extended Properties='Excel 8.0;'"
         If file.EndsWith(".csv") Then
-            ' The text driver takes the first line as column names.
-            connectionstring = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + file + ";Extended Properties='TEXT;HDR=Yes;FMT=Delimited;'"
+            ' The text driver opens the file's folder and takes the first line as column names.
+            connectionstring = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Path.GetDirectoryName(file) + ";Extended Properties='TEXT;HDR=Yes;FMT=Delimited;'"
         End If
-        Dim connection As New OleDbConnection(connectionstring)
-        connection.Open()
-        Dim table As DataTable = connection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, Nothing)
-        If (table Is Nothing) OrElse (table.Rows.Count < 1) Then
-            Return Nothing
-        End If
-        ' For a workbook, only the first table listed in the schema is read.
-        Dim sheet As String = table.Rows(0).Item("TABLE_NAME").ToString()
-        If file.EndsWith(".csv") Then
-            sheet = file.Substring(file.LastIndexOf("/"))
-        End If
-        Dim sql As String = "select * from [" + sheet + "]"
-        If file.EndsWith(".csv") Then
-            sql = "select * from [" + sheet + "]"
-        End If
-        Dim command As New OleDbCommand(sql, connection)
-        command.Connection = connection
-        Dim adapter As New OleDbDataAdapter
-        adapter.SelectCommand = command
-        Dim dataset As New DataSet
-        adapter.Fill(dataset)
-        connection.Close()
-        Return dataset.Tables(0)
+        Using connection As New OleDbConnection(connectionstring)
+            connection.Open()
+            Dim table As DataTable = connection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, Nothing)
+            If (table Is Nothing) OrElse (table.Rows.Count < 1) Then
+                Return Nothing
+            End If
+            ' For a workbook, only the first table listed in the schema is read.
+            Dim sheet As String = table.Rows(0).Item("TABLE_NAME").ToString()
+            If file.EndsWith(".csv") Then
+                sheet = Path.GetFileName(file)
+            End If
+            Dim sql As String = "select * from [" + sheet + "]"
+            If file.EndsWith(".csv") Then
+                sql = "select * from [" + sheet + "]"
+            End If
+            Dim command As New OleDbCommand(sql, connection)
+            command.Connection = connection
+            Dim adapter As New OleDbDataAdapter
+            adapter.SelectCommand = command
+            Dim dataset As New DataSet
+            adapter.Fill(dataset)
+            connection.Close()
+            Return dataset.Tables(0)
+        End Using
     End Function
     ''' <summary>
     ''' Writes a header line and one line per row, comma-separated, in the system ANSI code page.

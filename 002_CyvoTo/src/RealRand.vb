@@ -18,7 +18,7 @@ Public Class RealRand
         ' Computed as Long so that a span from Integer.MinValue to Integer.MaxValue does not
         ' overflow.
         Dim range As Long = (Convert.ToInt64(maxExclusiveValue) - Convert.ToInt64(minValue))
-        Dim Max As Long = (CType(((4.294967295E+09 / range) * range), Long))
+        Dim Max As Long = (CType(((4294967295L \ range) * range), Long))
 
         Dim randomUI As UInt32
         Do While True
