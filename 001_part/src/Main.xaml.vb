@@ -58,11 +58,13 @@ Partial Public Class MainWindow
                         Dim font As String = New CyvoTo.Ford().GetAs(AppDomain.CurrentDomain.BaseDirectory & "Fonts", "字体文件(*.ttf, *.otf)|*.ttf;*.otf")
                         If font = "" Then Return
                         Dim myFonts = System.Windows.Media.Fonts.GetFontFamilies(font)   '调取ttf
-                        Dim f = myFonts.ElementAtOrDefault(0)
+                        ' A file that yields no family throws here, and the warning below says so.
+                        Dim f = myFonts.ElementAt(0)
                         Me.主参数.Font = f
                         Me.主参数.元素 = IIf(s = "控笔", 内容类型.控笔, IIf(s = "笔画", 内容类型.笔画, IIf(s = "手写", 内容类型.手写, 内容类型.字帖)))
                         Me.SetFont()
                     Catch ex As Exception
+                        FenmetraControls.Msg.Warning("该字体文件无效，请重新选择")
                     End Try
                 Case "载入"
                     Try

@@ -134,6 +134,7 @@ Partial Public Class MainWindow
             Case "Weixin"
                 wx.Title = "微信扫一扫，获取软件使用权"
                 wx.Type = "LinkId"
+                RemoveHandler wx.ReAction, AddressOf ReAction
                 AddHandler wx.ReAction, AddressOf ReAction
                 wx.ShowDialog()
             Case "Title"
@@ -174,6 +175,7 @@ Partial Public Class MainWindow
             Case "Donate"
                 If uInfo.Bind = False Then
                     wx.Type = "LinkId"
+                    RemoveHandler wx.ReAction, AddressOf ReAction
                     AddHandler wx.ReAction, AddressOf ReAction
                     wx.ShowDialog()
                     代理请求 = True

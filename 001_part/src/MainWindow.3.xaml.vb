@@ -30,7 +30,7 @@ Partial Public Class MainWindow
                     GpBoot.Height = New GridLength(0)
                 End If
             Case "Back"
-                Me.Index.Visibility = Visibility.Collapsed
+                Me.Index.Visibility = Visibility.Hidden
             Case "Open"
                 Dim b As New Microsoft.Win32.OpenFileDialog
                 b.Filter = "易字帖文件(*.Ezt)|*.ezt"
@@ -210,6 +210,7 @@ Partial Public Class MainWindow
 
     Private Sub BindBtn_Click(sender As Object, e As RoutedEventArgs)
         wx.Type = "LinkId"
+        RemoveHandler wx.ReAction, AddressOf ReAction
         AddHandler wx.ReAction, AddressOf ReAction
         wx.ShowDialog()
     End Sub

@@ -25,7 +25,7 @@ Partial Public Class MainWindow
         ' and the top row gets 600 - 200 - 5 = 395.
         GpBoot.Height = New GridLength(ProsHeight)
         Dim 上高度 As Single = ProBox.ActualHeight - ProsHeight - 5
-        GpTop.Height = New GridLength(上高度)
+        GpTop.Height = New GridLength(Math.Max(0, 上高度))
         笔顺格设置.延时 = 延时
         Select Case 类型
             Case 属性类型.配置文件

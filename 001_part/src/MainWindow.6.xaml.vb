@@ -174,11 +174,11 @@ Partial Public Class MainWindow
     Private Sub update_showFromHidden(ByVal x As 特格)
 
 
-        ' Rewrites the code onto the current page, then stores this entry whole under it,
-        ' replacing any entry with that code rather than updating single fields as the other
+        ' Rewrites the code onto the current page, then stores a copy of this entry whole under it
+        ' (the source entry stays on its own page), replacing any entry with that code rather than updating single fields as the other
         ' helpers do.
         Dim sjh As New 数据.编号 : Dim BH = sjh.新码(x.编号, Me.翻页器.当前页)
-        Dim xx = x
+        Dim xx = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 特格)(Newtonsoft.Json.JsonConvert.SerializeObject(x))
         xx.编号 = BH
         ' Looks up the remapped code, not the source code, so a cell copied from another page
         ' never duplicates one already on this page.

@@ -230,10 +230,12 @@ Public Class MainWindow
                 Select Case Msg
                     Case "Bind"
                         wx.Type = "Bind"
+                        RemoveHandler wx.ReAction, AddressOf ReAction
                         AddHandler wx.ReAction, AddressOf ReAction
                         wx.ShowDialog()
                     Case "Vip"
                         wx.Type = "Vip"
+                        RemoveHandler wx.ReAction, AddressOf ReAction
                         AddHandler wx.ReAction, AddressOf ReAction
                         wx.ShowDialog()
                 End Select
@@ -279,13 +281,12 @@ Public Class MainWindow
 
     Private Sub Index_ReAction(p As FenmetraPanel.Page)
         Try
-            Newp = p
-
             '检验是否正确传入对象
-            If Newp.Snum <= 0 Then
+            If p.Snum <= 0 Then
                 MsgBox("当前模板出现未知错误，请联系软件作者解决")
                 Return
             End If
+            Newp = p
 
             Index.Visibility = Windows.Visibility.Hidden
             Dim tpl As New Template.MainPanel
@@ -636,6 +637,7 @@ Public Class MainWindow
                 CR.ShowDialog()
 
             Case "Weixin"
+                RemoveHandler wx.ReAction, AddressOf ReAction
                 AddHandler wx.ReAction, AddressOf ReAction
                 wx.ShowDialog()
             Case "UpLog"
@@ -797,6 +799,7 @@ Public Class MainWindow
 
     Private Sub Win_ReCon(s As String)
         Try
+            Newp.Content = s
             PageNum()
             Page.Content = s
             Page.ModiCon()
@@ -1023,12 +1026,14 @@ Public Class MainWindow
     Private Sub VipBtn_Click(sender As Object, e As RoutedEventArgs)
         wx.Type = "Vip"
 
+        RemoveHandler wx.ReAction, AddressOf ReAction
         AddHandler wx.ReAction, AddressOf ReAction
         wx.ShowDialog()
     End Sub
 
     Private Sub BindBtn_Click(sender As Object, e As RoutedEventArgs)
         wx.Type = "Bind"
+        RemoveHandler wx.ReAction, AddressOf ReAction
         AddHandler wx.ReAction, AddressOf ReAction
         wx.ShowDialog()
     End Sub

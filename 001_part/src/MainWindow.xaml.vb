@@ -47,16 +47,16 @@ Partial Public Class MainWindow
         Try
         属性全隐(11, "属性类型未知", 0L)
         提示("", 3)
+        If p.Snum <= 0 Then
+            FenmetraControls.Msg.Warning("当前模板出现未知错误，请联系软件作者解决", 200, Nothing, 14)
+            Exit Sub
+        End If
         主参数 = New FenmetraPanel.Page
         固定总页 = 0
         主参数 = p
         AddHandler 主参数.返回控件, AddressOf 主参数_返回控件
         提示("", 3)
         主参数.ChuanTou = IIf(p.Ftyp = "RowCp2", True, False)
-        If 主参数.Snum <= 0 Then
-            FenmetraControls.Msg.Warning("当前模板出现未知错误，请联系软件作者解决", 200, Nothing, 14)
-            Exit Sub
-        End If
         Index.Visibility = Visibility.Hidden
         隐藏属性区("")
         左侧按钮动画()
@@ -240,8 +240,8 @@ Partial Public Class MainWindow
                                 翻页器.总页数 = Pnum
                             Case FenmetraPanel.模板.分页类型.字号设定
                                 Dim NN As Integer = 替换.字出现次数(主参数.Content, " ") + 1
-                                主容器.Pnum = Int(NN / 主参数.Snum) + 1
-                                翻页器.总页数 = Int(NN / 主参数.Snum) + 1
+                                主容器.Pnum = Math.Ceiling(NN / 主参数.Snum)
+                                翻页器.总页数 = Math.Ceiling(NN / 主参数.Snum)
                             Case Else
                                 Dim N As Integer = 主参数.Snum
                                 If 主参数.Type = "Wrap" Then
@@ -264,7 +264,7 @@ Partial Public Class MainWindow
                                 If 提示 = "DelPage" Then
                                     Pnum = Math.Max(1, Math.Min(Pnum, 主容器.Pnum - 1))
                                 End If
-                                System.Diagnostics.Trace.WriteLine("提示=============" & 提示 & ">>>> " & 主参数.XYN.ToString & ">>>Math.Max(Math.Max(" & Len(主参数.Content) & "/" & N & ", " & 主面板().最大页 & ")," & 主参数.模组.最大页 & ")>>>>" & Pnum)
+                                System.Diagnostics.Trace.WriteLine("提示=============" & 提示 & ">>>> " & 主参数.XYN.ToString & ">>>Math.Max(Math.Max(" & Len(主参数.Content) & "/" & N & ", " & 主面板()?.最大页 & ")," & 主参数.模组?.最大页 & ")>>>>" & Pnum)
                                 主容器.Pnum = Pnum
                                 翻页器.总页数 = Pnum
                         End Select
@@ -361,6 +361,7 @@ Partial Public Class MainWindow
             Else
                 If hidewx = False Then
                     wx.Type = "LinkId"
+                    RemoveHandler wx.ReAction, AddressOf ReAction
                     AddHandler wx.ReAction, AddressOf ReAction
                     wx.ShowDialog()
                 End If

@@ -397,6 +397,7 @@ Partial Public Class MainWindow
             Dim 操作 As New 操作记录
             操作.操作 = "模块设置_返回数据"
             操作.编号 = 行.编号
+            操作.目标 = 对
             操作.数据 = JsonConvert.SerializeObject(行)
             ' A new 请求 is made per change, and the handler is attached to that instance only, so
             ' earlier requests do not call MK_数据执行 again.

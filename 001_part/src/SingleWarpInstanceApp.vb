@@ -14,7 +14,10 @@ Public Class SingleWarpInstanceApp
         Dim MyApp As New Application
         Dim mainWindow1 As New MainWindow
         MyApp.Run(mainWindow1)
-        Return MyBase.OnStartup(eventArgs)
+        ' Run returns when the window closes. False ends the start here, since the base class has
+        ' no main form of its own to run.
+        MyBase.OnStartup(eventArgs)
+        Return False
     End Function
 
     ' 重写OnStartupNext 为第二次启动实例时要处理的操作  

@@ -38,7 +38,7 @@ Module SubFn
     Private Sub SaveReg(ByVal _FilePathString As String, ByVal p_FileTypeName As String)
         Dim myReg1 As RegistryKey = Registry.ClassesRoot.OpenSubKey("", True)
         If myReg1.OpenSubKey(p_FileTypeName, True) IsNot Nothing Then
-            myReg1.DeleteSubKey(p_FileTypeName, True)
+            myReg1.DeleteSubKeyTree(p_FileTypeName)
         End If
         myReg1.CreateSubKey(p_FileTypeName)
         myReg1.OpenSubKey(p_FileTypeName, True).SetValue("", "Exec")
