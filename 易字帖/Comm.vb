@@ -22,13 +22,3 @@ Module Comm
     End Property
 End Module
 
-''' <summary>
-''' Runs the reseller lookup of wk on a pool thread.
-''' </summary>
-Public Class ew
-    Public wk As ZitieControl.Proxy
-
-    Public Sub wl(state As Object)
-        wk.Id(state)
-    End Sub
-End Class

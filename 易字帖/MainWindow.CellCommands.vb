@@ -14,7 +14,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' The Object parameter lets this act as a callback. The argument is ignored.
     ''' </summary>
-    Private Sub SetPageLater(a0 As Object)
+    Private Sub SetPageLater(state As Object)
         SetPageIdle()
     End Sub
 
@@ -25,7 +25,7 @@ Partial Public Class MainWindow
         Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.SystemIdle, New Action(Sub() SetPage()))
     End Sub
 
-    Private Sub SetPageLater2(a0 As Object)
+    Private Sub SetPageLater2(state As Object)
         SetPageIdle2()
     End Sub
 
@@ -60,7 +60,7 @@ Partial Public Class MainWindow
         b.格子 = "方格"
     End Sub
 
-    Private Sub ModiEliLater(a0 As Object)
+    Private Sub ModiEliLater(state As Object)
         ModiEliIdle()
     End Sub
 

@@ -3,7 +3,7 @@ Imports CyvoTo
 Imports Fenmetra.Utility
 Imports FenmetraControls
 Imports FenmetraPanel
-Imports Newtorn = Newtonsoft.Json
+Imports Newtonsoft.Json
 Imports ZitieControl
 Partial Public Class MainWindow
     Inherits WindowBase
@@ -15,7 +15,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Delegate Sub RunHandler(T As String)
     Public Delegate Sub ProHandler(s As String)
-    Public Delegate Sub WatitHandler(s As Boolean, m As String)
+    Public Delegate Sub WaitHandler(s As Boolean, m As String)
     Public Delegate Sub SXHandler(I As Integer)
 #End Region
 #Region "事件 登录"

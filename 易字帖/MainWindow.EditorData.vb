@@ -2,7 +2,7 @@ Imports System.Windows
 Imports CyvoTo
 Imports FenmetraPanel
 Imports Newtonsoft.Json
-Imports ZiTieControl
+Imports ZitieControl
 Partial Public Class MainWindow
     Inherits FenmetraControls.WindowBase
 

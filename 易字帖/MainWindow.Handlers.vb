@@ -82,7 +82,7 @@ Partial Public Class MainWindow
                         保存字帖()
                         Return
                     End If
-                    Dim watit As New WatitHandler(AddressOf WaitShow)
+                    Dim watit As New WaitHandler(AddressOf WaitShow)
                     Dispatcher.Invoke(watit, False, "字帖保存中……")
                     ' The JSON round trip yields a separate Page, so clearing the path and UserId
                     ' below affects only the saved copy, not the page on screen.

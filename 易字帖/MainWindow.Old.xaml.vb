@@ -11,7 +11,7 @@ Imports Newtonsoft.Json
 
 Public Class MainWindow
     Inherits WindowBase
-    Public Delegate Sub WatitHandler(ByVal s As Boolean, ByVal m As String)
+    Public Delegate Sub WaitHandler(ByVal s As Boolean, ByVal m As String)
     Public Delegate Sub ProHandler(ByVal s As String)
     Private Sig As New sign
 
@@ -219,12 +219,12 @@ Public Class MainWindow
     Private Sub PageLi_ReAction(ByVal Act As String, ByVal Msg As String)
         Select Case Act
             Case "ShowLoading"
-                Dim e As New WatitHandler(AddressOf WaitShow)
+                Dim e As New WaitHandler(AddressOf WaitShow)
                 ' Invoke marshals to the UI thread, so loading can be shown or hidden from worker
                 ' threads.
                 Dispatcher.Invoke(e, True, Msg)
             Case "HideLoading"
-                Dim e As New WatitHandler(AddressOf WaitShow)
+                Dim e As New WaitHandler(AddressOf WaitShow)
                 Dispatcher.Invoke(e, False, Msg)
             Case "ShowWx"
                 Select Case Msg
@@ -810,8 +810,8 @@ Public Class MainWindow
 
     Private Sub Sopen()
         Try
-            If Para.StarPath <> "" Then
-                Dim ReadPj As New MyJson With {.Obj = Newp, .Path = Para.StarPath}
+            If Para.StartPath <> "" Then
+                Dim ReadPj As New MyJson With {.Obj = Newp, .Path = Para.StartPath}
                 Dim D_tmp As FenmetraPanel.Page = JsonConvert.DeserializeObject(Of FenmetraPanel.Page)(ReadPj.ReadJsonD)
                 ' Opens a start-up project through the same path as the Open command.
                 Index_ReAction(D_tmp)

@@ -337,10 +337,10 @@ Partial Public Class MainWindow
     Private Sub PageLi_ReAction(ByVal Act As String, ByVal Msg As String)
         Select Case Act
             Case "ShowLoading"
-                Dim newdele As New WatitHandler(AddressOf WaitShow)
+                Dim newdele As New WaitHandler(AddressOf WaitShow)
                 Me.Dispatcher.Invoke(newdele, New Object() {True, Msg})
             Case "HideLoading"
-                Dim newdele As New WatitHandler(AddressOf WaitShow)
+                Dim newdele As New WaitHandler(AddressOf WaitShow)
                 Me.Dispatcher.Invoke(newdele, New Object() {False, Msg})
             Case "ShowDo"
                 Dim donateX As New donate()
@@ -354,7 +354,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub 提示(消息 As String, Optional 耗时 As Integer = 3)
-        Dim newdele As New WatitHandler(AddressOf WaitShow)
+        Dim newdele As New WaitHandler(AddressOf WaitShow)
         Me.Dispatcher.BeginInvoke(newdele, New Object() {True, 消息})
     End Sub
 

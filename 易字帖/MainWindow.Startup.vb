@@ -93,9 +93,7 @@ Partial Public Class MainWindow
         Try
             Dim p As New ZitieControl.Proxy
             AddHandler p.ReProXY, AddressOf Px_ReProXY
-            Dim e As New ew
-            e.wk = p
-            ThreadPool.QueueUserWorkItem(AddressOf e.wl)
+            ThreadPool.QueueUserWorkItem(AddressOf p.Id)
         Catch ex As Exception
             Tlog.Msg(ex, "易字帖")
         End Try
@@ -308,10 +306,10 @@ Partial Public Class MainWindow
 
     Private Sub Sopen()
         Try
-            If Para.StarPath <> "" Then
+            If Para.StartPath <> "" Then
                 Dim js As New MyJson With {
                     .Obj = 主参数,
-                    .Path = Para.StarPath
+                    .Path = Para.StartPath
                 }
                 ' The sheet is read from the start path into a new Page object, and any read or
                 ' parse failure is only logged, so the window keeps its current page.

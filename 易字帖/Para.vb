@@ -7,7 +7,7 @@ Module Para
     ''' <summary>
     ''' The sheet the program was started with (opened from a file), or "".
     ''' </summary>
-    Public ReadOnly StarPath As String = If(Environment.GetCommandLineArgs().Length > 1, Environment.GetCommandLineArgs()(1), "")
+    Public ReadOnly StartPath As String = If(Environment.GetCommandLineArgs().Length > 1, Environment.GetCommandLineArgs()(1), "")
     ''' <summary>
     ''' The build number the server's version is compared with, and the version shown.
     ''' </summary>
