@@ -25,14 +25,6 @@ Partial Public Class MainWindow
         Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.SystemIdle, New Action(Sub() SetPage()))
     End Sub
 
-    Private Sub SetPageLater2(state As Object)
-        SetPageIdle2()
-    End Sub
-
-    Private Sub SetPageIdle2()
-        Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.SystemIdle, New Action(Sub() SetPage()))
-    End Sub
-
     Private Sub SetViewSizeIdle()
         Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.SystemIdle, New Action(Sub() SetViewSize()))
     End Sub

@@ -43,7 +43,7 @@ Partial Public Class MainWindow
                     Me.纸设.ShowDialog()
                 Case "横向", "纵向"
                     Me.主参数.Pfx = s
-                    ThreadPool.QueueUserWorkItem(Sub() Me.SetPageIdle2())
+                    ThreadPool.QueueUserWorkItem(Sub() Me.SetPageIdle())
                 Case "硬笔", "软笔", "毛笔"
                     Me.主参数.Tool = s
                     Me.SetTool()
