@@ -124,10 +124,10 @@ Partial Public Class MainWindow
                 主容器.saveMade(文件, 后缀, 模板)
             End If
             p.Cli.LI.ForEach(Sub(x)
-                                 CType(x, HanYin).笔顺 = New 笔顺库
+                                 x.笔顺 = New 笔顺库
                              End Sub)
             p.Cli.LI.ForEach(Sub(x)
-                                 CType(x, HanYin).手写.矢量 = ""
+                                 x.手写.矢量 = ""
                              End Sub)
             Dim S1 = Newtonsoft.Json.JsonConvert.SerializeObject(p)
             提示("", 3)
@@ -169,66 +169,64 @@ Partial Public Class MainWindow
 #Disable Warning BC42106
 
     Private Sub 主容器_返回操作(指令 As 操作类型, 控件 As FenmetraPanel.模板.控件)
-        Dim T的控件 = 控件
         Select Case 指令
             Case 操作类型.模块移动
                 软件操作技巧.M = 主参数.模组
-                软件操作技巧.刷新列表(T的控件.编号)
+                软件操作技巧.刷新列表(控件.编号)
             Case 操作类型.模块删除
-                Dim E = New 页 With {.编号 = T的控件.编号, .起始 = 0, .页数 = 1}
+                Dim E = New 页 With {.编号 = 控件.编号, .起始 = 0, .页数 = 1}
                 新的总页(E)
-                Dim i = 主参数.模组.控件库.FindIndex(Function(x) x.编号 = T的控件.编号)
+                Dim i = 主参数.模组.控件库.FindIndex(Function(x) x.编号 = 控件.编号)
                 If i >= 0 Then
                     主参数.模组.控件库.RemoveAt(i)
                 End If
                 软件操作技巧.M = 主参数.模组
-                软件操作技巧.刷新列表(T的控件.编号)
+                软件操作技巧.刷新列表(控件.编号)
                 属性全隐(属性类型.模组全局)
             Case 操作类型.控件角度
-                Select Case T的控件.类型
+                Select Case 控件.类型
                     Case 控件类型.文本格
-                        Dim Bp As 行 = JsonConvert.DeserializeObject(Of 行)(T的控件.数据)
+                        Dim Bp As 行 = JsonConvert.DeserializeObject(Of 行)(控件.数据)
                         文字格设置.设置角度(Bp.角度)
                 End Select
             Case 操作类型.内容
             Case 操作类型.属性
-                Dim S1 = 主面板.模组
-                主参数.模组 = S1
+                主参数.模组 = 主面板.模组
                 If Not 停滞中 Then
-                    Select Case T的控件.类型
+                    Select Case 控件.类型
                         Case 控件类型.模组
-                            属性全隐(属性类型.模组属性, "主容器_返回操作>>>>>模组", T的控件.编号)
-                            Dim M = JsonConvert.DeserializeObject(Of FenmetraPanel.模块)(T的控件.数据)
-                            模块设置.序号 = T的控件.序号
+                            属性全隐(属性类型.模组属性, "主容器_返回操作>>>>>模组", 控件.编号)
+                            Dim M = JsonConvert.DeserializeObject(Of FenmetraPanel.模块)(控件.数据)
+                            模块设置.序号 = 控件.序号
                             模块设置.行 = M.参
                             模块设置.行.扩展.总页.总页 = 翻页器.总页数
                             模块设置.行.扩展.总页.当前 = 翻页器.当前页
                             模块设置.重载()
                         Case 控件类型.文本格
-                            属性全隐(属性类型.文本格属性, "主容器返回操作》》》》》属性", T的控件.编号)
-                            文字格设置.行 = JsonConvert.DeserializeObject(Of 行)(T的控件.数据)
+                            属性全隐(属性类型.文本格属性, "主容器返回操作》》》》》属性", 控件.编号)
+                            文字格设置.行 = JsonConvert.DeserializeObject(Of 行)(控件.数据)
                             文字格设置.行.扩展.总页.总页 = 翻页器.总页数
                             文字格设置.行.扩展.总页.当前 = 翻页器.当前页
                             文字格设置.重载()
                         Case 控件类型.全局设置
-                            全局属性(T的控件.数据)
+                            全局属性(控件.数据)
                         Case 控件类型.笔顺格
-                            属性全隐(属性类型.笔顺格属性, "主容器_返回操作>>>>>笔顺", T的控件.编号)
-                            笔顺格设置.行 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.笔顺)(T的控件.数据)
+                            属性全隐(属性类型.笔顺格属性, "主容器_返回操作>>>>>笔顺", 控件.编号)
+                            笔顺格设置.行 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.笔顺)(控件.数据)
                             笔顺格设置.行.扩展.总页.总页 = 翻页器.总页数
                             笔顺格设置.行.扩展.总页.当前 = 翻页器.当前页
                             笔顺格设置.重载()
                         Case 控件类型.图元
-                            Dim T As FenmetraPanel.模板.图元 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.图元)(T的控件.数据)
+                            Dim T As FenmetraPanel.模板.图元 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.图元)(控件.数据)
                             Select Case T.类型
                                 Case FenmetraPanel.模板.图元.图元类型.方
-                                    属性全隐(属性类型.图元属性, "主容器_返回操作>>>>>图元", T的控件.编号)
+                                    属性全隐(属性类型.图元属性, "主容器_返回操作>>>>>图元", 控件.编号)
                                     图形设置.元 = T
                                     图形设置.元.扩展.总页.总页 = 翻页器.总页数
                                     图形设置.当前页 = 翻页器.当前页
                                     图形设置.重载()
                                 Case Else
-                                    属性全隐(属性类型.线框属性, "主容器_返回操作>>>>>图元", T的控件.编号)
+                                    属性全隐(属性类型.线框属性, "主容器_返回操作>>>>>图元", 控件.编号)
                                     线框设置.元 = T
                                     线框设置.元.扩展.总页.总页 = 翻页器.总页数
                                     线框设置.当前页 = 翻页器.当前页
@@ -236,26 +234,26 @@ Partial Public Class MainWindow
                             End Select
 
                         Case 控件类型.矢画图
-                            属性全隐(属性类型.矢图属性, "主容器_返回操作>>>>>矢图", T的控件.编号)
-                            矢画图设置.元 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.图元)(T的控件.数据)
+                            属性全隐(属性类型.矢图属性, "主容器_返回操作>>>>>矢图", 控件.编号)
+                            矢画图设置.元 = JsonConvert.DeserializeObject(Of FenmetraPanel.模板.图元)(控件.数据)
                             矢画图设置.Visibility = Visibility.Visible
                             矢画图设置.元.扩展.总页.总页 = 翻页器.总页数
                             矢画图设置.当前页 = 翻页器.当前页
                             矢画图设置.重载("主容器_返回操作")
                         Case 控件类型.图片
-                            属性全隐(属性类型.图片属性, "主容器_返回操作>>>>>图片", T的控件.编号)
+                            属性全隐(属性类型.图片属性, "主容器_返回操作>>>>>图片", 控件.编号)
                             图片设置.模块 = False
-                            图片设置.图 = JsonConvert.DeserializeObject(Of 图片)(T的控件.数据)
+                            图片设置.图 = JsonConvert.DeserializeObject(Of 图片)(控件.数据)
                             图片设置.图.扩展.总页.总页 = 翻页器.总页数
                             图片设置.当前页 = 翻页器.当前页
                             图片设置.重载()
                             主容器.垂直定位(图片设置.图.坐标.Y)
                         Case 控件类型.文本
-                            属性全隐(属性类型.文字属性, "主容器_返回操作>>>>>文本", T的控件.编号)
+                            属性全隐(属性类型.文字属性, "主容器_返回操作>>>>>文本", 控件.编号)
                             文字设置.模块 = False
-                            文字设置.序号 = T的控件.序号
-                            文字设置.总量 = T的控件.总量
-                            文字设置.文 = JsonConvert.DeserializeObject(Of 文本)(T的控件.数据)
+                            文字设置.序号 = 控件.序号
+                            文字设置.总量 = 控件.总量
+                            文字设置.文 = JsonConvert.DeserializeObject(Of 文本)(控件.数据)
                             文字设置.文.扩展.总页.总页 = 翻页器.总页数
                             文字设置.当前页 = 翻页器.当前页
                             文字设置.重载()
