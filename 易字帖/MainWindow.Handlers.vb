@@ -31,11 +31,6 @@ Partial Public Class MainWindow
     Private Sub 获取笔画()
         Dim SourceString = "1643858731.png,1660998754.png,1660998804.png,1660998816.png,1660998829.png,1660998838.png,1660998849.png,1660998859.png,1660998871.png,1660998883.png,1660998897.png,1660998906.png,1660998918.png,1660998949.png,1660998975.png,1660998988.png,1660999009.png,1677591236.png,1677593707.png,1677595665.png,1677595676.png,1677595685.png,1677595701.png,1677595712.png,1677595725.png,1677595736.png,1677595746.png,1677595760.png,1677595772.png,1677595785.png,1677595796.png,1677595808.png,1677595817.png,1677595826.png,1677595834.png,1677595845.png,1677595854.png,1677595867.png,1677595877.png,1677595887.png,1677595900.png,1677595913.png,1677595923.png,1677595936.png,1677595948.png,1677595959.png,1677595970.png,1677595983.png,1677595993.png,1677596006.png,1677596016.png,1677596028.png,1677596039.png,1677596052.png,1677596062.png,1677596073.png,1677596084.png,1677596096.png,1677596107.png,1677596117.png,1677596127.png,1677596137.png,1677596147.png,1677596156.png,1677596169.png,1677596182.png,1677596192.png,1677596200.png,1677596211.png,1677596222.png,1677596232.png,1677596246.png,1677596256.png,1677596269.png,1677596279.png"
 
-        Dim res = Split(SourceString, ",")
-        Dim TMPList As New List(Of String)
-        For i = 0 To UBound(res)
-            TMPList.Add(res(i))
-        Next
         Dim FT = New Ford
         Dim Ftm As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔画区\"
         FT.BulidMoreFord(Ftm)
@@ -82,8 +77,7 @@ Partial Public Class MainWindow
                         保存字帖()
                         Return
                     End If
-                    Dim watit As New WaitHandler(AddressOf WaitShow)
-                    Dispatcher.Invoke(watit, False, "字帖保存中……")
+                    Dispatcher.Invoke(New WaitHandler(AddressOf WaitShow), False, "字帖保存中……")
                     ' The JSON round trip yields a separate Page, so clearing the path and UserId
                     ' below affects only the saved copy, not the page on screen.
                     Dim P = JsonConvert.DeserializeObject(Of FenmetraPanel.Page)(JsonConvert.SerializeObject(主参数))
@@ -125,14 +119,14 @@ Partial Public Class MainWindow
             ' The file dialog is offered only when the prompt returns the 保存 command. Any other
             ' answer leaves 文件名 unchanged.
             If FenmetraControls.Msg.保存("保存后的字帖可以下次继续编辑修改，如果要进行发布和打印请选择生成", 200, Nothing, 14) = 指令集.保存 Then
-                Dim openFileDialog1 As New Microsoft.Win32.SaveFileDialog
-                openFileDialog1.Filter = "易字帖文件(*.png)|*.png"
-                openFileDialog1.FileName = Unix.NowToStr & ".png"
-                openFileDialog1.InitialDirectory = FenmetraPanel.模板.地址库.保存字帖
-                openFileDialog1.AddExtension = True
-                openFileDialog1.RestoreDirectory = True
-                If openFileDialog1.ShowDialog() Then
-                    Dim FilePath As String = openFileDialog1.FileName.ToString()
+                Dim saveFileDialog As New Microsoft.Win32.SaveFileDialog
+                saveFileDialog.Filter = "易字帖文件(*.png)|*.png"
+                saveFileDialog.FileName = Unix.NowToStr & ".png"
+                saveFileDialog.InitialDirectory = FenmetraPanel.模板.地址库.保存字帖
+                saveFileDialog.AddExtension = True
+                saveFileDialog.RestoreDirectory = True
+                If saveFileDialog.ShowDialog() Then
+                    Dim FilePath As String = saveFileDialog.FileName
                     文件名 = FilePath
                     Dim P = JsonConvert.DeserializeObject(Of FenmetraPanel.Page)(JsonConvert.SerializeObject(主参数))
                     P.Cli.ClearPath()
@@ -152,16 +146,16 @@ Partial Public Class MainWindow
     Private Sub 全局设置_返回数据(行 As 行, 对 As 操作对象, 提示 As String)
         ' Row changes are applied only while the global settings panel is visible.
         If 全局设置.Visibility = Visibility.Visible Then
-            Dim temper As New 操作记录
-            temper.操作 = "全局设置_返回数据全局加载"
-            temper.编号 = 行.编号
-            temper.目标 = 对
-            temper.数据 = JsonConvert.SerializeObject(行)
+            Dim 操作 As New 操作记录
+            操作.操作 = "全局设置_返回数据全局加载"
+            操作.编号 = 行.编号
+            操作.目标 = 对
+            操作.数据 = JsonConvert.SerializeObject(行)
             ' Each change gets its own request object. The result returns through 数据执行 to QJ_数据执行
             ' as the same row serialized in 数据.
             Dim 请求 As New FenmetraPanel.全局.请求
             AddHandler 请求.数据执行, AddressOf QJ_数据执行
-            请求.执行(temper)
+            请求.执行(操作)
         End If
     End Sub
 

@@ -121,17 +121,17 @@ Partial Public Class MainWindow
                         Case "Div"
                             FenmetraControls.Msg.Warning("自由排版可直接使用画图功能,无需使用此背景图和前景图功能")
                         Case Else
-                            Dim indx As Long = 99
+                            Dim 组号 As Long = 99
 
-                            Dim con As Long = 新行号(Me.主参数.模组.控件库, Me.翻页器.当前页, indx)
+                            Dim 行号 As Long = 新行号(Me.主参数.模组.控件库, Me.翻页器.当前页, 组号)
 
                             Dim pct As New 图片() With {
                                     .页码 = Me.翻页器.当前页,
-                                    .组号 = indx,
-                                    .行号 = con,
+                                    .组号 = 组号,
+                                    .行号 = 行号,
                                     .坐标 = New Point(0, 0)
                                 }
-                            pct.编号 = New 编号(Me.翻页器.当前页, indx, con, 0).合成
+                            pct.编号 = New 编号(Me.翻页器.当前页, 组号, 行号, 0).合成
                             pct.图源 = AppDomain.CurrentDomain.BaseDirectory & "img\LoadPicOld.jpg"
                             pct.区域 = New Rect() With {
                                     .X = 0,
@@ -140,18 +140,18 @@ Partial Public Class MainWindow
                                     .Height = 150
                                 }
 
-                            pct.背景 = IIf(s = "背景图", True, False)
+                            pct.背景 = s = "背景图"
                             pct.尺寸 = New Size(CyvoTo.文件.图片(pct.图源).Width, CyvoTo.文件.图片(pct.图源).Height)
-                            pct.坐标 = New Point(con * 20, con * 20)
+                            pct.坐标 = New Point(行号 * 20, 行号 * 20)
 
-                            Dim con1 As New FenmetraPanel.模板.控件 With {
+                            Dim 新控件 As New FenmetraPanel.模板.控件 With {
                                     .编号 = pct.编号,
-                                    .类型 = 2,
+                                    .类型 = 控件类型.图片,
                                     .数据 = JsonConvert.SerializeObject(pct)
                                 }
-                            Me.主参数.模组.控件库.Add(con1)
+                            Me.主参数.模组.控件库.Add(新控件)
                             Me.主面板.模组 = Me.主参数.模组
-                            Me.主面板.追加控件(con1)
+                            Me.主面板.追加控件(新控件)
                     End Select
                 Case "弹出注脚设置窗口"
                     FenmetraControls.Msg.Warning("注脚功能已经取消,你可以在页面上点击鼠标右键,弹出菜单项,体验更完善的注脚功能")
@@ -337,11 +337,9 @@ Partial Public Class MainWindow
     Private Sub PageLi_ReAction(ByVal Act As String, ByVal Msg As String)
         Select Case Act
             Case "ShowLoading"
-                Dim newdele As New WaitHandler(AddressOf WaitShow)
-                Me.Dispatcher.Invoke(newdele, New Object() {True, Msg})
+                Me.Dispatcher.Invoke(New WaitHandler(AddressOf WaitShow), True, Msg)
             Case "HideLoading"
-                Dim newdele As New WaitHandler(AddressOf WaitShow)
-                Me.Dispatcher.Invoke(newdele, New Object() {False, Msg})
+                Me.Dispatcher.Invoke(New WaitHandler(AddressOf WaitShow), False, Msg)
             Case "ShowDo"
                 Dim donateX As New donate()
                 donateX.ShowDialog()
@@ -354,8 +352,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub 提示(消息 As String, Optional 耗时 As Integer = 3)
-        Dim newdele As New WaitHandler(AddressOf WaitShow)
-        Me.Dispatcher.BeginInvoke(newdele, New Object() {True, 消息})
+        Me.Dispatcher.BeginInvoke(New WaitHandler(AddressOf WaitShow), True, 消息)
     End Sub
 
     Private Sub WaitShow(s As Boolean, m As String)

@@ -77,7 +77,6 @@ Partial Public Class MainWindow
 
 
     Private Sub Ceshi_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
-        Dim t As DefaultAsynNotify = sender
     End Sub
 
     Private Sub Bh()
@@ -105,8 +104,7 @@ Partial Public Class MainWindow
     ''' returns, so a call from the thread-pool work started in Proxy can still touch the controls.
     ''' </summary>
     Private Sub Px_ReProXY(s As String)
-        Dim a As New ProHandler(AddressOf setProxy)
-        Me.Dispatcher.Invoke(a, s)
+        Me.Dispatcher.Invoke(New ProHandler(AddressOf setProxy), s)
     End Sub
     Private Sub setProxy(s As String)
         ' CR and LF are removed so a single-line code is stored; "A1" & vbCrLf becomes "A1".
@@ -125,10 +123,6 @@ Partial Public Class MainWindow
                 Dim a As New CopyRight
                 AddHandler a.ReAction, AddressOf ReAction
                 a.ShowDialog()
-                Dim here As Double = 200
-                Dim bg As Double = here / 2
-                Dim t As Double = Triangle.Tan(3)
-                Dim g As String = "M" & (here / 2 - 5) & "," & (here / 2) & "L" & (here / 2 + 5) & "," & (here / 2) & "M" & (here / 2) & "," & (here / 2 - 5) & "L" & (here / 2) & "," & (here / 2 + 5)
             Case "Weixin"
                 wx.Title = "微信扫一扫，获取软件使用权"
                 wx.Type = "LinkId"
@@ -208,7 +202,6 @@ Partial Public Class MainWindow
             Dim a As New CopyRight
             a.ShowDialog()
         End If
-        Dim dbs As String = CyvoTo.Setting.Read("Base", "DB", "")
     End Sub
 
 
@@ -281,7 +274,7 @@ Partial Public Class MainWindow
             主面板.内容 = s
             主面板.SetCon()
         Catch ex As Exception
-            Tlog.WriteLine(Now & vbTab & "Main_Recon" & vbTab & ex.Message.ToString)
+            Tlog.WriteLine(Now & vbTab & "Main_Recon" & vbTab & ex.Message)
         End Try
     End Sub
     Private Sub 输入_ReCon(id As String, s As String)

@@ -227,7 +227,6 @@ Partial Public Class MainWindow
     Private Sub InPage_ReDelta(i As Integer)
         ' A positive delta scrolls Index up. With offset 300 and i = 40, it moves to 260.
         Dim p As Double = Index.VerticalOffset
-        Dim a As Point = New Point(0, p)
         Index.ScrollToVerticalOffset(p - i)
     End Sub
     Private Sub InPage_ReMore(A As String)
@@ -255,9 +254,7 @@ Partial Public Class MainWindow
         End With
         停滞.CZ = G
         停滞.延时 = 1000
-        Dim myThreadDelegate As New System.Threading.ThreadStart(AddressOf 停滞.执行)
-        Dim myThread As New System.Threading.Thread(myThreadDelegate)
-        myThread.Start()
+        Call New System.Threading.Thread(AddressOf 停滞.执行).Start()
     End Sub
 
     ''' <summary>
@@ -266,8 +263,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub 停滞_可否执行(可以 As Boolean, 数据 As String, 目标 As FenmetraPanel.模板.操作对象)
         If 可以 Then
-            Dim RunCode As New RunHandler(AddressOf 停滞任务)
-            Me.Dispatcher.Invoke(RunCode, 数据)
+            Me.Dispatcher.Invoke(New RunHandler(AddressOf 停滞任务), 数据)
         End If
     End Sub
 

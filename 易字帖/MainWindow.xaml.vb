@@ -45,18 +45,17 @@ Partial Public Class MainWindow
     End Sub
     Private Sub Index_ReAction(p As FenmetraPanel.Page)
         Try
-        属性全隐(11, "属性类型未知", 0L)
+        属性全隐(FenmetraPanel.模板.属性类型.未知, "属性类型未知", 0L)
         提示("", 3)
         If p.Snum <= 0 Then
             FenmetraControls.Msg.Warning("当前模板出现未知错误，请联系软件作者解决", 200, Nothing, 14)
             Exit Sub
         End If
-        主参数 = New FenmetraPanel.Page
         固定总页 = 0
         主参数 = p
         AddHandler 主参数.返回控件, AddressOf 主参数_返回控件
         提示("", 3)
-        主参数.ChuanTou = IIf(p.Ftyp = "RowCp2", True, False)
+        主参数.ChuanTou = p.Ftyp = "RowCp2"
         Index.Visibility = Visibility.Hidden
         隐藏属性区("")
         左侧按钮动画()
@@ -177,8 +176,7 @@ Partial Public Class MainWindow
     End Sub
     Private Sub PN_可否执行(ByVal 可以 As Boolean, 数据 As String, ByVal 目标 As FenmetraPanel.模板.操作对象)
         If 可以 Then
-            Dim rs As New RunHandler(AddressOf PageNumSub)
-            Dispatcher.Invoke(rs, 数据)
+            Dispatcher.Invoke(New RunHandler(AddressOf PageNumSub), 数据)
         End If
     End Sub
     Private Sub PageNumSub(提示 As String)

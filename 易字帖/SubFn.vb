@@ -27,7 +27,7 @@ Module SubFn
                 '注册之  
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Sub
 

@@ -6,8 +6,7 @@ Partial Public Class Temp
 
     Public Sub BuildPinyinCsv()
 
-        Dim aa = ""
-        Dim ab As New Ford
+        Dim 输出 = ""
         Dim ExcelLj As String = "D:\VS2017\WPF\易字帖\易字帖\bin\Release\汉字拼音数据库.xls"
         Dim DB = New DataTable
         DB.Columns.Add("ID")
@@ -33,19 +32,19 @@ Partial Public Class Temp
             ' character contains an apostrophe.
             Dim hzKey = hz.Replace("'", "''")
 
-            Dim esg = TPyDB.Select("HZ='" & hzKey & "'")
-            If esg.Count <= 0 Then
-                Dim jg = TPyDB.NewRow()
+            Dim 已有行 = TPyDB.Select("HZ='" & hzKey & "'")
+            If 已有行.Count <= 0 Then
+                Dim 新行 = TPyDB.NewRow()
                 idp += 1
-                jg("ID") = idp
-                jg("HZ") = hz
-                jg("PY") = py
+                新行("ID") = idp
+                新行("HZ") = hz
+                新行("PY") = py
 
-                TPyDB.Rows.Add(jg)
+                TPyDB.Rows.Add(新行)
             Else
                 ' Readings append in sheet order without removing duplicates, e.g. "a" then "b"
                 ' gives "a,b".
-                Dim pye = esg(0)("PY").ToString() & "," & py
+                Dim pye = 已有行(0)("PY").ToString() & "," & py
                 TPyDB.Select("HZ='" & hzKey & "'")(0)("PY") = pye
             End If
 
@@ -56,12 +55,12 @@ Partial Public Class Temp
         For i As Integer = 0 To TPyDB.Rows.Count - 1
             ' Every line, including the first, is preceded by a line break, so the file starts
             ' with an empty line.
-            aa = aa & vbCrLf & TPyDB.Rows(i)("HZ").ToString & ":" & TPyDB.Rows(i)("PY").ToString
+            输出 = 输出 & vbCrLf & TPyDB.Rows(i)("HZ").ToString & ":" & TPyDB.Rows(i)("PY").ToString
             RaiseEvent StatusChanged("Run", "正在排列：" & i)
 
         Next
         Dim t As New Text
-        t.CreatNewFile("D:\VS2017\WPF\易字帖\易字帖\bin\Release\py.csv", aa)
+        t.CreatNewFile("D:\VS2017\WPF\易字帖\易字帖\bin\Release\py.csv", 输出)
         RaiseEvent StatusChanged("Over", "")
     End Sub
 

@@ -5,7 +5,6 @@ Partial Public Class Temp
     Public Event ReSta(a As String, s As String)
     Public Sub CnPy()
         Dim vs As String = ""
-        Dim csv As New Ford
         Dim xlspath As String = "D:\VS2017\WPF\易字帖\易字帖\bin\Release\汉字拼音数据库.xls"
         Dim newdt As New DataTable
         newdt.Columns.Add("ID")

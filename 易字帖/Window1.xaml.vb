@@ -201,8 +201,6 @@ Partial Public Class Window1
                 Return
             End If
         Else
-            Dim Dt As String = Newtonsoft.Json.JsonConvert.SerializeObject(Hl)
-
             Dim TXT As New CyvoTo.Text
             Dim ss As String = "D:\VS2017\WPF\易字帖\易字帖\bin\Release\HzPy.txt"
             TXT.CreatNewFile(ss, NewStr)
