@@ -235,7 +235,6 @@ Partial Public Class MainWindow
                     文字设置.Visibility = Visibility.Hidden
                     矢画图设置.Visibility = Visibility.Hidden
                     模块设置.Visibility = Visibility.Hidden
-                    模块设置.Visibility = Visibility.Hidden
                     图形设置.Visibility = Visibility.Hidden
                     全局设置.Visibility = Visibility.Hidden
                 Catch ex As Exception
