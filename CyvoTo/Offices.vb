@@ -121,11 +121,7 @@ Public Class Offices
                 sheet = Path.GetFileName(file)
             End If
             Dim sql As String = "select * from [" + sheet + "]"
-            If file.EndsWith(".csv") Then
-                sql = "select * from [" + sheet + "]"
-            End If
             Dim command As New OleDbCommand(sql, connection)
-            command.Connection = connection
             Dim adapter As New OleDbDataAdapter
             adapter.SelectCommand = command
             Dim dataset As New DataSet

@@ -55,7 +55,7 @@ Public Class Profile
     End Sub
 
     Public Sub WriteIni()
-        WriteOneString((_section), (_key), (_Value), FileName)
+        WriteOneString(_section, _key, _Value, FileName)
         RaiseEvent ReIni("Write", "ok")
 
     End Sub
@@ -73,9 +73,8 @@ Public Class Profile
     End Function
     Private Function WriteOneString(ByVal section As String, ByVal key As String, ByVal value As String, ByVal filename As String) As Long
         Dim lValue As Long
-        Dim sNull As String = New String(" ", 1000)
         ' The value is NUL-terminated before the call.
-        sNull = value & Chr(0)
+        Dim sNull As String = value & Chr(0)
         ' The comparison yields a Boolean, so success is stored as -1 and failure as 0.
         lValue = WritePrivateProfileString(section, key, sNull, filename) <> 0
         Return lValue
