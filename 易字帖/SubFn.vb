@@ -22,7 +22,6 @@ Module SubFn
                 tFTypeReg.ExePath = AppDomain.CurrentDomain.BaseDirectory + AppDomain.CurrentDomain.FriendlyName
                 tFTypeReg.ExtendName = ".ezt"
                 tFTypeReg.IconPath = AppDomain.CurrentDomain.BaseDirectory + "Ezt.ico"
-                Dim tReg As New FileTypeRegister()
                 FileTypeRegister.RegisterFileType(tFTypeReg)
                 '注册之  
             End If
