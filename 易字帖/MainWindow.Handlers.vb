@@ -38,8 +38,8 @@ Partial Public Class MainWindow
         Dim pathlist = FT.GetAllFF(Ftm, True)
 
         For Each F In pathlist
-            ' A file is deleted when its name occurs anywhere in SourceString. This is a substring
-            ' test against the whole text, not a lookup in the split list.
+            ' A file is deleted when its name occurs anywhere in SourceString, a substring test
+            ' against the whole text.
             If InStr(SourceString, F.Name) Then
                 File.Delete(F.FullName)
             End If

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Threading
 Imports Microsoft.VisualBasic.ApplicationServices
-Public Class SingleWarpInstanceApp
+Public Class SingleInstanceApp
     Inherits WindowsFormsApplicationBase
 
     Public Sub New()
