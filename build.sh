@@ -10,7 +10,7 @@ dotnet build Yizitie.sln -c Release
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: *//')
 export MONO_IOMAP=all
 mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-  tests/bin/Release/net48/Tests.dll -xml tests/bin/results.xml
+  tests/bin/Release/net48/Tests.dll -noappdomain -xml tests/bin/results.xml
 python3 - <<'PY'
 import xml.etree.ElementTree as E
 a = E.parse('tests/bin/results.xml').getroot().find('assembly')

@@ -10,13 +10,13 @@ Public Class RealRandTests
 
     <Fact>
     Public Sub NextIsEvenOverAWideRange()
-        ' The lowest quarter of this range must come up about a quarter of the time, not half.
+        ' The lowest third of this range must come up about a third of the time, not half.
         Dim r As New RealRand
         Dim low = 0
         For i = 1 To 800
             If r.Next(Integer.MinValue, 1 << 30) < Integer.MinValue + (1 << 30) Then low += 1
         Next
-        Assert.InRange(low, 120, 280)
+        Assert.InRange(low, 210, 330)
     End Sub
 
     <Fact>
